@@ -6,14 +6,14 @@ Imports ASF_Sampler.StringAttendant
 Class MainWindow
 
     ''' <summary>
-    ''' All three XML buttons read, write and delete this one file, placed in the directory ASF_WPF
-    ''' reports rather than in a user folder.
+    ''' All three XML buttons read, write and delete this one file, placed in the program's own
+    ''' directory, which MyAppInfo reports, rather than in a user folder.
     ''' </summary>
-    Private ReadOnly TestFile As String = Path.Combine(ASF_WPF.My.Application.Info.DirectoryPath, "TestData.xml")
+    Private ReadOnly TestFile As String = Path.Combine(MyAppInfo.DirectoryPath, "TestData.xml")
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs)
 
-        Title = ASF_WPF.My.Application.Info.Title
+        Title = MyAppInfo.Title
 
         Dim SortList() As String = {"2", "1", "0", "02"}
         ' Array.Sort works in place and is not stable, so the second sort starts from this order,
@@ -23,14 +23,14 @@ Class MainWindow
         Array.Sort(SortList, New ASF_WPF.SortSupplemant.LogicalStringComparer())
         SortLogicalStringComparer.Text = String.Join(" < ", SortList)
 
-        Description.Text = ASF_WPF.My.Application.Info.Description
+        Description.Text = MyAppInfo.Description
 
         Dim Icon As New Imaging.BitmapImage(New Uri("pack://application:,,,/Resources/icon_BeltaVia-Assort_00.ico"))
         ' Title must contain a full-width tilde, or IndexOf returns -1 and Insert throws; this
         ' handler has no Try, so loading would stop. The break goes before the tilde.
         Dim ProgramTitle As String = Title.Insert(Title.IndexOf("～"c), CrLf.Single)
-        Dim FilePath As New Uri(Path.Combine(ASF_WPF.My.Application.Info.DirectoryPath, "ASF_WPF-readme.txt"))
-        About.Fill(Icon, ProgramTitle, ASF_WPF.My.Application.Info.Version, ASF_WPF.My.Application.Info.Copyright, ASF_WPF.My.Application.Info.CompanyName, FilePath)
+        Dim FilePath As New Uri(Path.Combine(MyAppInfo.DirectoryPath, "ASF_WPF-readme.txt"))
+        About.Fill(Icon, ProgramTitle, MyAppInfo.Version, MyAppInfo.Copyright, MyAppInfo.Company, FilePath)
 
     End Sub
 
@@ -73,10 +73,10 @@ Class MainWindow
         Try
             ' Create and analyze must build this path the same way. ChangeExtension replaces any
             ' text after the last dot, so a name like "A.B" gives "A.lnk".
-            Dim ShortcutFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), Path.ChangeExtension(ASF_WPF.My.Application.Info.AssemblyName, ".lnk"))
+            Dim ShortcutFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), Path.ChangeExtension(MyAppInfo.Name, ".lnk"))
             ' Only the extension is swapped, for example "X.dll" becomes "X.exe"; this line does
             ' not check that the file exists.
-            Dim ExecutableFile As String = Path.ChangeExtension(ASF_WPF.My.Application.Info.Location, ".exe")
+            Dim ExecutableFile As String = Path.ChangeExtension(MyAppInfo.Location, ".exe")
             ' Paths are built before asking so the dialog can show them, and inside Try so errors
             ' in building them are reported too.
             If MessageBox.Show($"以下の設定でショートカットを作成します。{CrLf.Single}上書きに注意してください。{CrLf.Double}作成先:{CrLf.Single}{ShortcutFile}{CrLf.Double}リンク先：{ExecutableFile}{CrLf.Double}その他いい加減な値が設定されます。", Title, MessageBoxButton.OKCancel, MessageBoxImage.Information) = MessageBoxResult.OK Then
@@ -91,7 +91,7 @@ Class MainWindow
 
     Private Sub ShortcutAnalyze_Click(sender As Object, e As RoutedEventArgs)
         Try
-            Dim ShortcutFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), Path.ChangeExtension(ASF_WPF.My.Application.Info.AssemblyName, ".lnk"))
+            Dim ShortcutFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), Path.ChangeExtension(MyAppInfo.Name, ".lnk"))
             Using Shortcut As New ASF_WPF.StorageIO.Shortcut(ShortcutFile)
                 Dim Message As New Text.StringBuilder($"ショートカット解析{CrLf.Double}")
                 Message.AppendLine($"[場所]{CrLf.Single}{ShortcutFile}")
