@@ -37,9 +37,10 @@ Namespace StorageIO
         ''' </summary>
         Public Sub Create(targetPath As String, arguments As String, workingDirectory As String, hotkey As String, windowStyle As Integer, description As String, iconLocation As String)
             Dim Icon = If(iconLocation, ""), IconIndex = 0
-            If Icon.Contains(","c) Then
-                IconIndex = Integer.Parse(Icon.Substring(Icon.LastIndexOf(","c) + 1))
-                Icon = Icon.Remove(Icon.LastIndexOf(","c))
+            Dim Comma = Icon.LastIndexOf(","c)
+            If Comma >= 0 Then
+                IconIndex = Integer.Parse(Icon.Substring(Comma + 1))
+                Icon = Icon.Remove(Comma)
             End If
             ' StringData in the order the format sets.
             Dim Strings = {(HasName, description), (HasWorkingDir, workingDirectory), (HasArguments, arguments), (HasIconLocation, Icon)}.Where(Function(s) Not String.IsNullOrEmpty(s.Item2))
