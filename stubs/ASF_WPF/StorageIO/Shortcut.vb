@@ -85,7 +85,6 @@ Namespace StorageIO
                 Arguments = ReadString(Reader, Flags, HasArguments)
                 Dim Icon = ReadString(Reader, Flags, HasIconLocation)
                 IconLocation = If(Icon = "", "", $"{Icon},{IconIndex}")
-                TargetPath = ""
                 Dim BlockSize = Reader.ReadInt32
                 Do While BlockSize >= 8
                     If Reader.ReadInt32 = EnvironmentVariableDataBlock Then
@@ -124,14 +123,13 @@ Namespace StorageIO
             Dim Value = 0
             For Each Part In If(text, "").Split("+"c, StringSplitOptions.RemoveEmptyEntries Or StringSplitOptions.TrimEntries)
                 Dim Modifier = Array.Find(Modifiers, Function(m) m.Name.Equals(Part, StringComparison.OrdinalIgnoreCase))
-                Dim Key = Enumerable.Range(0, 256).FirstOrDefault(Function(code) Part.Equals(KeyName(code), StringComparison.OrdinalIgnoreCase), -1)
                 If Modifier.Name IsNot Nothing Then
                     Value = Value Or Modifier.Flag
-                ElseIf Key >= 0 Then
-                    Value = Value Or Key
-                Else
-                    Throw New ArgumentException($"Not a hotkey: {text}", NameOf(text))
+                    Continue For
                 End If
+                Dim Key = Enumerable.Range(0, 256).FirstOrDefault(Function(code) Part.Equals(KeyName(code), StringComparison.OrdinalIgnoreCase), -1)
+                If Key < 0 Then Throw New ArgumentException($"Not a hotkey: {text}", NameOf(text))
+                Value = Value Or Key
             Next
             Return Value
         End Function
