@@ -10,7 +10,7 @@ Public Class MyAppInfo
     ''' Shared initializers run in declaration order, so asm must stay above this line.
     ''' </summary>
     Private Shared ReadOnly asmName As AssemblyName = asm.GetName
-    'Proparties.
+    'Properties.
     Public Shared ReadOnly Property Title As String = asm.GetCustomAttribute(Of AssemblyTitleAttribute)?.Title
     Public Shared ReadOnly Property Description As String = asm.GetCustomAttribute(Of AssemblyDescriptionAttribute)?.Description
     Public Shared ReadOnly Property Company As String = asm.GetCustomAttribute(Of AssemblyCompanyAttribute)?.Company
