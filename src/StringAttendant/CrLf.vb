@@ -1,9 +1,6 @@
 Namespace StringAttendant
 Public Class CrLf
-    ''' <summary>
-    ''' No As clause, so these fields are typed Object.
-    ''' </summary>
-    Public Shared ReadOnly [Single] = Environment.NewLine
-    Public Shared ReadOnly [Double] = Environment.NewLine & Environment.NewLine
+    Public Shared ReadOnly [Single] As String = Environment.NewLine
+    Public Shared ReadOnly [Double] As String = Environment.NewLine & Environment.NewLine
 End Class
 End Namespace
