@@ -16,15 +16,15 @@ Namespace StorageIO
             Catch ex As PlatformNotSupportedException
                 Dim FullPath = IO.Path.GetFullPath(path)
                 Dim Trash = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolderOption.Create), "Trash")
-                Directory.CreateDirectory(IO.Path.Combine(Trash, "files"))
-                Directory.CreateDirectory(IO.Path.Combine(Trash, "info"))
+                Dim Files = Directory.CreateDirectory(IO.Path.Combine(Trash, "files")).FullName
+                Dim Info = Directory.CreateDirectory(IO.Path.Combine(Trash, "info")).FullName
                 Dim Name = IO.Path.GetFileName(FullPath), Number = 1
-                Do While IO.Path.Exists(IO.Path.Combine(Trash, "files", Name)) OrElse File.Exists(IO.Path.Combine(Trash, "info", Name & ".trashinfo"))
+                Do While IO.Path.Exists(IO.Path.Combine(Files, Name)) OrElse File.Exists(IO.Path.Combine(Info, Name & ".trashinfo"))
                     Number += 1
                     Name = $"{IO.Path.GetFileNameWithoutExtension(FullPath)}.{Number}{IO.Path.GetExtension(FullPath)}"
                 Loop
-                File.Move(FullPath, IO.Path.Combine(Trash, "files", Name))
-                File.WriteAllText(IO.Path.Combine(Trash, "info", Name & ".trashinfo"), $"[Trash Info]{vbLf}Path={New Uri(FullPath).AbsolutePath}{vbLf}DeletionDate={Date.Now:yyyy-MM-ddTHH:mm:ss}{vbLf}")
+                File.Move(FullPath, IO.Path.Combine(Files, Name))
+                File.WriteAllText(IO.Path.Combine(Info, Name & ".trashinfo"), $"[Trash Info]{vbLf}Path={New Uri(FullPath).AbsolutePath}{vbLf}DeletionDate={Date.Now:yyyy-MM-ddTHH:mm:ss}{vbLf}")
             End Try
         End Sub
     End Class
